@@ -1,0 +1,7 @@
+#!/usr/bin/env bash
+# Stand-in for the host: makes a fresh database for the host stand-in and the add-on.
+# Usage: bash stubs/makedb.sh FILE
+set -e
+here=$(cd "$(dirname "$0")" && pwd)
+rm -f "$1"
+cat "$here/host.sql" "$here/../002_BribeNoRepository/src/BribeNo.sql" "$here/hostpages.sql" | sqlite3 "$1"
