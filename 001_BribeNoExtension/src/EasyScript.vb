@@ -526,7 +526,7 @@ Public Class EasyScript
         qb.From = "BribeNoSupportedPages"
         qb.AppendWhereParameter("ASPXPage", 1)
 
-        tmp = Me.conn.Query(qb, Me.page.AppName, Exact.Data.EDLQueryOptions.ReadOnlyTransaction)
+        tmp = Me.conn.Query(qb, Me.page.AppName, Exact.Data.EDLQueryOptions.ReadOnlyTransaction Or Exact.Data.EDLQueryOptions.SingleRecord)
 
         If tmp IsNot Nothing Then
             Result = New PageInfo()

@@ -35,7 +35,7 @@ Partial Class BribeNoLicense
                 Me.errLicense.Mode = Exact.Web.UI.Controls.BCErrorMessages.BCErrorMessagesMode.Message
                 Me.errLicense.Errors.Add(Me.term.String(39210, "Your licence has been updated successfully."))
 
-                If licFile.Status = LicenseFile.LicenseStatus.WillExpire Then
+                If licFile.Status = LicenseFile.LicenseStatus.elsBeforeExpire Then
                     'license not yet expired. Use term "Your license will expire at date DD/MM/YYYY."
                     Dim sLanguageVariable = Me.term.ConstructTerm(553, "Your licence will expire soon.", 0, Me.env.FormatDateTime(licFile.EndDate, Exact.Common.DateTimeFormat.Date))
                     'Comment, do not add Terms.
@@ -47,7 +47,7 @@ Partial Class BribeNoLicense
                 If licFile IsNot Nothing Then
                     ' Only expired or not-yet-valid licences show their date range; every other
                     ' failure gets just the contact message below.
-                    If licFile.Status = LicenseFile.LicenseStatus.Expired OrElse licFile.Status = LicenseFile.LicenseStatus.NotValidYet Then
+                    If licFile.Status = LicenseFile.LicenseStatus.elsExpired OrElse licFile.Status = LicenseFile.LicenseStatus.elsNotValidYet Then
                         licenseReadable = String.Format(Me.term.String(34381, "The licence was valid from {0} until {1}."), Me.env.FormatDateTime(licFile.StartDate, Exact.Common.DateTimeFormat.Date), Me.env.FormatDateTime(licFile.EndDate, Exact.Common.DateTimeFormat.Date))
                         Me.errLicense.Errors.Add(licenseReadable)
                     End If
@@ -71,7 +71,7 @@ Partial Class BribeNoLicense
             Dim query As New Exact.Data.QueryBuilder(Me.conn)
             query.Select = "CustomerID, Name"
             query.From = "ExactLicense"
-            Dim data = Me.conn.Query(query)
+            Dim data = Me.conn.Query(query, Nothing, Exact.Data.EDLQueryOptions.SingleRecord)
             If data IsNot Nothing Then
                 ' Columns are read by position in Select order: 0 is CustomerID, 1 is Name.
                 ' Reordering the Select list swaps the fields.
