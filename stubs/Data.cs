@@ -181,6 +181,7 @@ namespace Exact.Data
             db = new SqliteConnection("Data Source=" + dbPath + ";Version=3;BinaryGUID=False;");
             db.Open();
             ExecSql("PRAGMA foreign_keys = ON", null);
+            ExecSql("PRAGMA busy_timeout = 10000", null);
         }
 
         /// <summary>Rows as Object(row, column); Nothing for no row; SingleRecord gives the first row,

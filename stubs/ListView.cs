@@ -180,6 +180,7 @@ namespace Exact.Web.UI.Controls
             if (!Page.IsPostBack)
             {
                 if (startAction == BCDataSourceAction.Edit) LoadFields();
+                else foreach (var x in fields) if (x.Field.Value == null) x.Field.Value = x.Prop.Value;
                 return;
             }
             foreach (var x in fields) x.Prop.Value = x.Field.BoundValue;
@@ -230,8 +231,8 @@ namespace Exact.Web.UI.Controls
 
         protected override void Render(HtmlTextWriter w)
         {
-            w.Write("<input type=\"hidden\" name=\"BCAction\" value=\"{0}\" />", startAction == BCDataSourceAction.Edit ? 1 : 0);
-            w.Write("<input type=\"hidden\" name=\"ID\" value=\"{0}\" />", HttpUtility.HtmlAttributeEncode(recordID ?? ""));
+            w.Write("<input type=\"hidden\" id=\"BCAction\" name=\"BCAction\" value=\"{0}\" />", startAction == BCDataSourceAction.Edit ? 1 : 0);
+            w.Write("<input type=\"hidden\" id=\"ID\" name=\"ID\" value=\"{0}\" />", HttpUtility.HtmlAttributeEncode(recordID ?? ""));
             w.Write("<input type=\"hidden\" id=\"SysAction\" name=\"SysAction\" value=\"\" />");
         }
     }

@@ -34,6 +34,8 @@ namespace Exact.Repository
     public class Property
     {
         internal object Loaded;
+        /// <summary>The column's default, for a new record.</summary>
+        internal string Default;
         object value;
 
         internal Property(string name, ERBasicType type) { Name = name; BasicType = type; }
@@ -93,9 +95,9 @@ namespace Exact.Repository
                 erc = (ERCBase)Activator.CreateInstance(Type.GetType(ercName, true));
                 erc.env = env;
             }
-            var columns = (object[,])env.Connection.Query(new QueryBuilder(env.Connection) { Select = "name, type", From = "pragma_table_info('" + table + "')" });
+            var columns = (object[,])env.Connection.Query(new QueryBuilder(env.Connection) { Select = "name, type, dflt_value", From = "pragma_table_info('" + table + "')" });
             for (int i = 0; i <= columns.GetUpperBound(0); i++)
-                Props.Add(new Property((string)columns[i, 0], TypeOf((string)columns[i, 1])));
+                Props.Add(new Property((string)columns[i, 0], TypeOf((string)columns[i, 1])) { Default = ((string)columns[i, 2])?.Trim('\'') });
         }
 
         public PropertyCollection Props { get; } = new PropertyCollection();
@@ -110,7 +112,7 @@ namespace Exact.Repository
         public void AddNew()
         {
             isNew = true;
-            foreach (var p in Props) p.Load(null);
+            foreach (var p in Props) p.Load(p.Default);
             if (erc is IErcDefault d)
                 foreach (var p in Props) { var v = d.get_Default(p.Name); if (v != null) p.Value = v; }
         }

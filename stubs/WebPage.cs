@@ -46,8 +46,15 @@ namespace Exact.Web.UI.Page
             }
         }
 
+        /// <summary>The user named by ?SysUser=NAME (remembered in the cookie from then on), else the cookie's.</summary>
         public static string CurrentUser(HttpContext context)
         {
+            var asked = context.Request.QueryString["SysUser"];
+            if (!string.IsNullOrEmpty(asked))
+            {
+                context.Response.Cookies.Add(new HttpCookie(UserCookie, asked));
+                return asked;
+            }
             var cookie = context.Request.Cookies[UserCookie];
             return string.IsNullOrEmpty(cookie?.Value) ? "admin" : cookie.Value;
         }
@@ -58,6 +65,15 @@ namespace Exact.Web.UI.Page
             Response.StatusCode = 403;
             Response.Write("Access denied.");
             Response.End();
+        }
+
+        static void DisableFields(System.Web.UI.Control parent)
+        {
+            foreach (System.Web.UI.Control c in parent.Controls)
+            {
+                if (c is Exact.Web.UI.Controls.FieldBase field) field.Enabled = false;
+                DisableFields(c);
+            }
         }
 
         public void AppendStartUpScript(string script) => startUpScript.AppendLine(script);
@@ -77,9 +93,11 @@ namespace Exact.Web.UI.Page
             }
         }
 
+        /// <summary>A read-only page shows its fields disabled.</summary>
         protected override void OnPreRender(EventArgs e)
         {
             base.OnPreRender(e);
+            if (ReadOnly) DisableFields(this);
             if (startUpScript.Length > 0)
                 ClientScript.RegisterStartupScript(GetType(), "startup", "window.onload = function() {\n" + startUpScript + "};", true);
         }

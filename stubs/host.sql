@@ -1,4 +1,5 @@
 -- Stand-in for the host: the host's own tables and seed rows (not the host's real schema).
+PRAGMA journal_mode = WAL;
 CREATE TABLE Users (ID INT NOT NULL PRIMARY KEY, UserName NVARCHAR(50) NOT NULL UNIQUE, IsAdmin BIT NOT NULL, LanguageCode NVARCHAR(5));
 CREATE TABLE Roles (ID INT NOT NULL PRIMARY KEY, Description NVARCHAR(100));
 CREATE TABLE UserRoles (UserID INT NOT NULL, RoleID INT NOT NULL, PRIMARY KEY (UserID, RoleID));
