@@ -142,7 +142,7 @@ Public Class BribeNoSections
             uc.Add("BCAction", BCAction)
         End If
 
-        If ID.Length > 0 Then
+        If Not String.IsNullOrEmpty(ID) Then
             uc.Add("ID", ID)
         End If
 
