@@ -258,7 +258,7 @@ Public Class BribeNoExport
         End With
         Dim table As Object = conn.Query(q)
 
-        If table Is Nothing Then Return Nothing
+        If table Is Nothing Then Return returnList
 
         ' UBound on the two-dimensional result gives the last row index, for example 2 for three
         ' rows.
