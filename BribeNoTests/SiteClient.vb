@@ -13,7 +13,6 @@ Public Class SiteClient
 
     Public Property StatusCode As Integer
     Public Property Html As String
-    Public Property Url As String
     Public Property Headers As WebHeaderCollection
 
     Public Sub New(Optional user As String = "admin")
@@ -31,11 +30,31 @@ Public Class SiteClient
 
     ''' <summary>Posts the current page's form with its rendered values, changed by the values given.</summary>
     Public Function Submit(Optional values As Dictionary(Of String, String) = Nothing) As String
+        Return Send(FormAction(), String.Join("&", FormValues(values).Select(Function(f) WebUtility.UrlEncode(f.Key) & "=" & WebUtility.UrlEncode(f.Value))))
+    End Function
+
+    ''' <summary>Posts the current page's form as multipart/form-data, with a file.</summary>
+    Public Function Upload(fileField As String, content As String, Optional values As Dictionary(Of String, String) = Nothing) As String
+        Dim boundary = "----" & Guid.NewGuid().ToString("N")
+        Dim body As New Text.StringBuilder()
+        For Each f In FormValues(values)
+            body.Append($"--{boundary}{vbCrLf}Content-Disposition: form-data; name=""{f.Key}""{vbCrLf}{vbCrLf}{f.Value}{vbCrLf}")
+        Next
+        body.Append($"--{boundary}{vbCrLf}Content-Disposition: form-data; name=""{fileField}""; filename=""export.xml""{vbCrLf}Content-Type: text/xml{vbCrLf}{vbCrLf}{content}{vbCrLf}--{boundary}--{vbCrLf}")
+        Return Send(FormAction(), body.ToString(), "multipart/form-data; boundary=" & boundary)
+    End Function
+
+    Private Function FormAction() As String
+        Return WebUtility.HtmlDecode(Regex.Match(Html, "<form method=""post"" action=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ''' <summary>The form's values as a browser posts them: no disabled field, no unticked box.</summary>
+    Private Function FormValues(values As Dictionary(Of String, String)) As List(Of KeyValuePair(Of String, String))
         Dim form As New List(Of KeyValuePair(Of String, String))
         Dim given = If(values, New Dictionary(Of String, String))
         For Each m As Match In Regex.Matches(Html, "<input ([^>]*)>")
             Dim name = Attr(m.Value, "name"), type = Attr(m.Value, "type")
-            If name Is Nothing OrElse given.ContainsKey(name) OrElse m.Value.Contains(" disabled") Then Continue For
+            If name Is Nothing OrElse given.ContainsKey(name) OrElse m.Value.Contains(" disabled") OrElse type = "file" Then Continue For
             If type = "checkbox" AndAlso Not m.Value.Contains(" checked") Then Continue For
             form.Add(New KeyValuePair(Of String, String)(name, WebUtility.HtmlDecode(If(Attr(m.Value, "value"), ""))))
         Next
@@ -51,18 +70,16 @@ Public Class SiteClient
         For Each v In given
             If v.Value IsNot Nothing Then form.Add(v)
         Next
-        Dim action = WebUtility.HtmlDecode(Regex.Match(Html, "<form method=""post"" action=""([^""]*)""").Groups(1).Value)
-        Return Send(action, String.Join("&", form.Select(Function(f) WebUtility.UrlEncode(f.Key) & "=" & WebUtility.UrlEncode(f.Value))))
+        Return form
     End Function
 
-    Private Function Send(page As String, body As String) As String
+    Private Function Send(page As String, body As String, Optional contentType As String = "application/x-www-form-urlencoded") As String
         Dim request = CType(WebRequest.Create(New Uri(New Uri(BaseUrl), page)), HttpWebRequest)
         request.CookieContainer = cookies
-        request.AllowAutoRedirect = True
         If body IsNot Nothing Then
             request.Method = "POST"
-            request.ContentType = "application/x-www-form-urlencoded"
-            Using w As New IO.StreamWriter(request.GetRequestStream())
+            request.ContentType = contentType
+            Using w As New IO.StreamWriter(request.GetRequestStream(), New Text.UTF8Encoding(False))
                 w.Write(body)
             End Using
         End If
@@ -74,7 +91,6 @@ Public Class SiteClient
         End Try
         Using response
             StatusCode = CInt(response.StatusCode)
-            Url = response.ResponseUri.PathAndQuery.TrimStart("/"c)
             Headers = response.Headers
             Using r As New IO.StreamReader(response.GetResponseStream())
                 Html = r.ReadToEnd()

@@ -21,7 +21,7 @@ Public Class SitePagesTests
         Return env.Connection.Query(qb, id, EDLQueryOptions.ExecuteScalar)
     End Function
 
-    Private Shared Function Form(ParamArray pairs() As String) As Dictionary(Of String, String)
+    Public Shared Function Form(ParamArray pairs() As String) As Dictionary(Of String, String)
         Dim result As New Dictionary(Of String, String)
         For i = 0 To pairs.Length - 1 Step 2
             result(pairs(i)) = pairs(i + 1)
