@@ -386,8 +386,8 @@ Public Class EasyScript
                 }
 
                 If SearchIndex > 0 Then
-                    If (s.Substring(SearchIndex - 1, 1) = "'" AndAlso EndPos + 1 < s.Length AndAlso s.Substring(EndPos + 1, 1) = "'") OrElse
-                       (s.Substring(SearchIndex - 1, 1) = """" AndAlso EndPos + 1 < s.Length AndAlso s.Substring(EndPos + 1, 1) = """") Then
+                    If (s.Substring(SearchIndex - 1, 1) = "'" AndAlso EndPos + 2 < s.Length AndAlso s.Substring(EndPos + 2, 1) = "'") OrElse
+                       (s.Substring(SearchIndex - 1, 1) = """" AndAlso EndPos + 2 < s.Length AndAlso s.Substring(EndPos + 2, 1) = """") Then
                         pi.NeedsEscaping = True
                     End If
                 End If
