@@ -93,6 +93,13 @@ namespace Exact.Web.UI.Page
             }
         }
 
+        /// <summary>A page that sent a file in its place (Response.End) renders nothing more. Under Mono the end of
+        /// the request can be lost when the page's own Catch takes the abort that Response.End raises.</summary>
+        protected override void Render(System.Web.UI.HtmlTextWriter writer)
+        {
+            if (Response.ContentType == "text/html") base.Render(writer);
+        }
+
         /// <summary>A read-only page shows its fields disabled.</summary>
         protected override void OnPreRender(EventArgs e)
         {
