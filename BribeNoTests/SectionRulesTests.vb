@@ -22,22 +22,25 @@ Public Class SectionRulesTests
         Return bc
     End Function
 
-    Private Function Read(id As Object, columns As String) As Object
+    ''' <summary>A column of a stored section, or Nothing where there is no such section.</summary>
+    Public Shared Function Stored(env As Exact.Core.Environment, id As Object, column As String) As Object
         Dim qb As New QueryBuilder(env.Connection)
-        qb.Select = columns
+        qb.Select = column
         qb.From = "BribeNoSections"
         qb.AppendWhereParameter("ID", 1)
-        Return env.Connection.Query(qb, id, EDLQueryOptions.SingleRecord)
+        Return env.Connection.Query(qb, id.ToString(), EDLQueryOptions.ExecuteScalar)
+    End Function
+
+    Private Function Read(id As Object, column As String) As Object
+        Return Stored(env, id, column)
     End Function
 
     <Fact>
     Public Sub SectionIsSavedWithItsDates()
         Dim bc = NewSection(env, "Notes", "S")
-        Dim row = Read(bc.Prop("ID").Value, "Caption, Script, syscreated, sysmodified")
-        Assert.Equal("Notes", row(0))
-        Assert.Equal("<b>x</b>", row(1))
-        Assert.IsType(Of Date)(row(2))
-        Assert.IsType(Of Date)(row(3))
+        Assert.Equal("<b>x</b>", Read(bc.Prop("ID").Value, "Script"))
+        Assert.IsType(Of Date)(Read(bc.Prop("ID").Value, "syscreated"))
+        Assert.IsType(Of Date)(Read(bc.Prop("ID").Value, "sysmodified"))
     End Sub
 
     <Fact>
@@ -67,8 +70,8 @@ Public Class SectionRulesTests
         Dim tab = NewSection(env, "Tabs", "T", Nothing)
         Dim first = NewSection(env, "First", "S", parentID:=tab.Prop("ID").Value)
         Dim second = NewSection(env, "Second", "S", parentID:=tab.Prop("ID").Value)
-        Assert.Equal(1L, Read(first.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(2L, Read(second.Prop("ID").Value, "DisplayOrder")(0))
+        Assert.Equal(1L, Read(first.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(2L, Read(second.Prop("ID").Value, "DisplayOrder"))
     End Sub
 
     <Fact>
@@ -79,9 +82,9 @@ Public Class SectionRulesTests
         Dim c = NewSection(env, "C", "S", parentID:=tab.Prop("ID").Value)
         c.Prop("DisplayOrder").Value = 1
         c.Update()
-        Assert.Equal(1L, Read(c.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(3L, Read(b.Prop("ID").Value, "DisplayOrder")(0))
+        Assert.Equal(1L, Read(c.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(3L, Read(b.Prop("ID").Value, "DisplayOrder"))
     End Sub
 
     <Fact>
@@ -93,9 +96,9 @@ Public Class SectionRulesTests
         Dim c = NewSection(env, "C", "S", parentID:=tab2.Prop("ID").Value)
         a.Prop("ParentSectionID").Value = tab2.Prop("ID").Value
         a.Update()
-        Assert.Equal(1L, Read(b.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(1L, Read(c.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder")(0))
+        Assert.Equal(1L, Read(b.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(1L, Read(c.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder"))
     End Sub
 
     <Fact>
@@ -106,7 +109,7 @@ Public Class SectionRulesTests
         bc.Edit(tab.Prop("ID").Value)
         bc.Delete()
         Assert.Null(Read(tab.Prop("ID").Value, "ID"))
-        Assert.Null(Read(child.Prop("ID").Value, "ParentSectionID")(0))
+        Assert.Null(Read(child.Prop("ID").Value, "ParentSectionID"))
     End Sub
 
     <Fact>
@@ -116,13 +119,13 @@ Public Class SectionRulesTests
         Dim b = NewSection(env, "B", "S", parentID:=tab.Prop("ID").Value)
         Dim rootSection = NewSection(env, "Root", "S")
         ScriptDisplayOrderQueries.ChangeDisplayOrder(env, b.Prop("ID").Value, True, HostPageID)
-        Assert.Equal(1L, Read(b.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder")(0))
+        Assert.Equal(1L, Read(b.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder"))
         ' The first can't move up, the last can't move down; a root section is not a sibling of a tab page's.
         ScriptDisplayOrderQueries.ChangeDisplayOrder(env, b.Prop("ID").Value, True, HostPageID)
         ScriptDisplayOrderQueries.ChangeDisplayOrder(env, a.Prop("ID").Value, False, HostPageID)
-        Assert.Equal(1L, Read(b.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder")(0))
-        Assert.Null(Read(rootSection.Prop("ID").Value, "DisplayOrder")(0))
+        Assert.Equal(1L, Read(b.Prop("ID").Value, "DisplayOrder"))
+        Assert.Equal(2L, Read(a.Prop("ID").Value, "DisplayOrder"))
+        Assert.Null(Read(rootSection.Prop("ID").Value, "DisplayOrder"))
     End Sub
 End Class

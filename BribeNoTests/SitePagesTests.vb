@@ -14,11 +14,7 @@ Public Class SitePagesTests
     End Function
 
     Private Function Stored(id As Object, column As String) As Object
-        Dim qb As New QueryBuilder(env.Connection)
-        qb.Select = column
-        qb.From = "BribeNoSections"
-        qb.AppendWhereParameter("ID", 1)
-        Return env.Connection.Query(qb, id, EDLQueryOptions.ExecuteScalar)
+        Return SectionRulesTests.Stored(env, id, column)
     End Function
 
     Public Shared Function Form(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -32,11 +28,19 @@ Public Class SitePagesTests
     <Fact>
     Public Sub ListShowsSectionsWithTheDemoLicenceAndFilters()
         Dim bc = NewSection("S")
-        Dim caption = CStr(bc.Prop("Caption").Value)
+        Dim caption = ">" & CStr(bc.Prop("Caption").Value) & "</a>"
         Assert.Contains(caption, admin.Get("BribeNoSections.aspx"))
         Assert.Contains("Demo licence", admin.Html)
-        admin.Submit(Form("FilterTitle", caption, "FilterTitleOperator", "0"))
+        admin.Submit(Form("FilterTitle", CStr(bc.Prop("Caption").Value), "FilterTitleOperator", "0"))
         Assert.Contains(caption, admin.Html)
+        admin.Submit(Form("FilterEnabled", "0"))
+        Assert.DoesNotContain(caption, admin.Html)
+        admin.Submit(Form("FilterEnabled", "", "FilterSectionType", "T"))
+        Assert.DoesNotContain(caption, admin.Html)
+        admin.Submit(Form("FilterSectionType", "", "FilterModified_From", Date.Today.ToString("yyyy-MM-dd")))
+        Assert.Contains(caption, admin.Html)
+        admin.Submit(Form("FilterModified_From", "", "FilterModified_To", Date.Today.AddDays(-1).ToString("yyyy-MM-dd")))
+        Assert.DoesNotContain(caption, admin.Html)
         admin.Submit(Form("FilterTitle", "no such title", "FilterTitleOperator", "2"))
         Assert.Contains("No data found.", admin.Html)
         Assert.DoesNotContain(caption, admin.Html)

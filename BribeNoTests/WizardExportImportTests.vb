@@ -20,11 +20,7 @@ Public Class WizardExportImportTests
     End Function
 
     Private Function Exists(id As Object) As Boolean
-        Dim qb As New QueryBuilder(env.Connection)
-        qb.Select = "ParentSectionID"
-        qb.From = "BribeNoSections"
-        qb.AppendWhereParameter("ID", 1)
-        Return env.Connection.Query(qb, id.ToString()) IsNot Nothing
+        Return SectionRulesTests.Stored(env, id, "ID") IsNot Nothing
     End Function
 
     Private Sub Delete(bc As BusinessComponent)
