@@ -17,6 +17,8 @@ INSERT INTO UserRoles VALUES (2, 1);
 INSERT INTO Languages VALUES ('DE', 'German', 'Deutsch'), ('EN', 'English', NULL), ('NL', 'Dutch', 'Nederlands');
 INSERT INTO Terms VALUES (6450, 'NL', 'Geen gegevens gevonden.'), (11133, 'NL', 'Sectie'), (10189, 'NL', 'Titel');
 INSERT INTO ExactLicense VALUES ('100200', 'Fabrikam Demo');
+-- The host's easy lists are configured, so the section page offers the Easy List wizard.
+INSERT INTO Settings VALUES (0, 'CSEasyListRequestType', '0');
 INSERT INTO Absences VALUES (1, 'Absences of an employee', 'where EmpID = @P1 and Year = @P2'), (2, 'All absences', NULL);
 
 -- The table of the host page HostItem.aspx (business component HostItems, stubs/host.repository.xml).
