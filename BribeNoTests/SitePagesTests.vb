@@ -105,10 +105,17 @@ Public Class SitePagesTests
 
     <Fact>
     Public Sub TabPageWithSectionsCannotBeDeletedAndOrdersThem()
-        Dim tab = NewSection("T", Nothing)
-        Dim a = NewSection("S", parentID:=tab.Prop("ID").Value)
-        Dim b = NewSection("S", parentID:=tab.Prop("ID").Value)
-        admin.Get("BribeNoSection.aspx?BCAction=1&ID=" & CStr(tab.Prop("ID").Value))
+        ' The tab page is made as a user does: page, then type (both post back), title, Save.
+        admin.Get("BribeNoSection.aspx?BCAction=0")
+        admin.Submit(Form("PageID", SectionRulesTests.HostPageID))
+        admin.Submit(Form("SectionType", "T"))
+        Assert.Equal(200, admin.StatusCode)
+        admin.Submit(Form("Caption", "Tabs " & Guid.NewGuid().ToString("N"), "SysAction", "Save"))
+        Dim tabID = Text.RegularExpressions.Regex.Match(admin.Html, "id=""ID"" name=""ID"" value=""([^""]+)""").Groups(1).Value
+        Assert.Equal("T", Stored(tabID, "SectionType"))
+        Dim a = NewSection("S", parentID:=tabID)
+        Dim b = NewSection("S", parentID:=tabID)
+        admin.Get("BribeNoSection.aspx?BCAction=1&ID=" & tabID)
         Assert.Contains("id=""btnDelete"" class=""exButton"" onclick=""if (!confirm(&#39;Delete?&#39;)) return; SysSetValue(&#39;SysAction&#39;, &#39;Delete&#39;); SysSubmit();"" disabled", admin.Html)
         admin.Submit(Form("MoveDirection", "U", "MoveID", CStr(b.Prop("ID").Value)))
         Assert.Equal(1L, Stored(b.Prop("ID").Value, "DisplayOrder"))

@@ -251,9 +251,9 @@ namespace Exact.Data
             return cmd;
         }
 
+        /// <summary>Binds the values handed to Query or Exec as @1, @2...; a value of Nothing is bound as NULL.</summary>
         static void Bind(SqliteCommand cmd, object parameters)
         {
-            if (parameters == null) return;
             var list = parameters is object[] array ? array : new[] { parameters };
             for (int i = 0; i < list.Length; i++)
                 if (cmd.CommandText.Contains("@" + (i + 1))) cmd.Parameters.AddWithValue("@" + (i + 1), DbValue(list[i]));
