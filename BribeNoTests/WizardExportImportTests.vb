@@ -99,6 +99,13 @@ Public Class WizardExportImportTests
         Assert.Equal("attachment;filename=EasyScript - Export.xml", admin.Headers("Content-Disposition"))
         Dim sections = CType(New XmlSerializer(GetType(List(Of EasySection))).Deserialize(New IO.StringReader(xml)), List(Of EasySection))
         Assert.Equal({CStr(a.Prop("ID").Value), CStr(b.Prop("ID").Value)}.OrderBy(Function(x) x), sections.Select(Function(s) s.ID.ToString()).OrderBy(Function(x) x))
+        ' With a tab page chosen in the filter, only its sections are listed.
+        Dim tab = NewSection("T", Nothing)
+        Dim child = NewSection("S", parentID:=tab.Prop("ID").Value)
+        admin.Get("BribeNoExport.aspx")
+        admin.Html = admin.Html.Replace($"<option value=""{tab.Prop("ID").Value}"">", $"<option value=""{tab.Prop("ID").Value}"" selected>")
+        admin.Submit()
+        Assert.Equal({CStr(child.Prop("ID").Value)}, Text.RegularExpressions.Regex.Matches(admin.Html, "name=""cCheck"" value=""([^""]+)""").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value))
     End Sub
 
     <Fact>

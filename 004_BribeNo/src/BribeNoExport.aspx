@@ -38,7 +38,7 @@
                 <ex:CardField ID="cfFilterSectionType" runat="server" Caption="Type">
                     <ex:ComboBox ID="FilterSectionType" runat="server" ListValues="select DatabaseChar, Description, TermID from DDtests where TableName = 'BribeNoSections' and FieldName = 'SectionType' order by DatabaseChar" />
                 </ex:CardField>
-                <ex:CardField ID="cfFilterTabPage" runat="server" Caption="Tab page"><ex:ComboBox ID="FilterTabPage" runat="server" /></ex:CardField>
+                <ex:CardField ID="cfFilterTabPage" runat="server" Caption="Tab page"><ex:ComboBox ID="FilterTabPage" runat="server" ListValues="select ID, Caption, CaptionID from BribeNoSections where SectionType = 'T' order by Caption" /></ex:CardField>
                 <ex:CardField ID="cfFilterPage" runat="server" Caption="Page"><ex:ComboBox ID="FilterPage" runat="server" AutoPostBack="true" /></ex:CardField>
             </ex:CardSection>
         </ex:CardColumn>
