@@ -34,13 +34,28 @@ Public Class EasyScriptTests
         env.Connection.Exec(update, SectionRulesTests.HostPageID)
     End Sub
 
+    Private Sub SetCode(code As String)
+        Dim update As New UpdateBuilder(env.Connection)
+        update.Table = "HostItems"
+        update.AppendSetValue("Code", code)
+        update.AppendWhereParameter("ID", 1)
+        env.Connection.Exec(update, 1)
+    End Sub
+
     <Fact>
     Public Sub ScriptSectionShowsInTheDefaultColumnWithTheRecordFilledIn()
-        NewSection("A script", "<p id=""k"">{{KeyValue}}</p><script>var d = '{{Description}}'; var a = ""{{Amount}}""; var on = {{Active}}; var o = {{OwnerID}}; var x = '{{NoSuchProperty}}';</script>")
+        NewSection("A script", "<p id=""k"">{{KeyValue}}</p><p>{{Code}}</p><script>var d = '{{Description}}'; var c = ""{{Code}}""; var a = ""{{Amount}}""; var on = {{Active}}; var o = {{OwnerID}}; var x = '{{NoSuchProperty}}';</script>")
         NewSection("B script", "second")
-        Dim html = Show()
+        Dim html As String
+        Try
+            SetCode("<A-100> ""oak"" \1")
+            html = Show()
+        Finally
+            SetCode("A-100")
+        End Try
         Assert.Matches("<div id=""ccMain"" class=""cardcolumn"">.*<fieldset id=""cs[0-9a-f]{32}"" class=""cardsection""><legend>DEMO MODUS - A script - DEMO MODUS</legend>.*</div>\s*</div>", html.Replace(vbLf, ""))
-        Assert.Contains("<p id=""k"">1</p><script>var d = 'O\'Brien\'s desk'; var a = ""1,234.50""; var on = 1; var o = {1b4e28ba-2fa1-11d2-883f-0016d3cca427}; var x = '';</script>", html)
+        ' A value is HTML-encoded in markup and string-encoded between quotes.
+        Assert.Contains("<p id=""k"">1</p><p>&lt;A-100&gt; &quot;oak&quot; \1</p><script>var d = 'O\u0027Brien\u0027s desk'; var c = ""\u003cA-100\u003e \""oak\"" \\1""; var a = ""1,234.50""; var on = 1; var o = {1b4e28ba-2fa1-11d2-883f-0016d3cca427}; var x = '';</script>", html)
         ' Demo mode shows the first section only.
         Assert.DoesNotContain("B script", html)
     End Sub
@@ -85,6 +100,8 @@ Public Class EasyScriptTests
             qb.AppendWhere("Message", "ccMissing not found.")
             Assert.NotEqual(0L, env.Connection.Query(qb, Nothing, EDLQueryOptions.ExecuteScalar))
             SetPage(Nothing, "crMain")
+            Assert.Contains("DEMO MODUS - A script - DEMO MODUS", Show())
+            SetPage("", "crMain")
             Assert.Contains("DEMO MODUS - A script - DEMO MODUS", Show())
         Finally
             SetPage("ccMain", "crMain")

@@ -124,7 +124,7 @@ Public Class EasyScript
         'Here we'll find a row and put everything into the first column of the row.
         'Option: If a DefaultColumn is defined we'll just put it in there.
         Dim col As Exact.Web.UI.Controls.CardColumn = Nothing
-        If PageInfo.DefaultColumn IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(PageInfo.DefaultColumn) Then
             col = TryCast(Me.page.FindControl(PageInfo.DefaultColumn), Exact.Web.UI.Controls.CardColumn)
 
             If col Is Nothing Then
@@ -323,6 +323,7 @@ Public Class EasyScript
             End If
         Else
             Dim bc As New Exact.Repository.BusinessComponent(env, pInfo.BusinessComponent)
+            Dim searchFrom As Integer = 0
 
             Try
                 'Set the key
@@ -354,14 +355,24 @@ Public Class EasyScript
                     End If
 
                     If param.NeedsEscaping Then
-                        sValue = sValue.Replace("'", "\'")
+                        sValue = HttpUtility.JavaScriptStringEncode(sValue)
+                    Else
+                        sValue = HttpUtility.HtmlEncode(sValue)
                     End If
 
-                    sOutputScript = sOutputScript.Replace(param.Tag, sValue)
+                    'Each occurrence has its own entry, in script order, so only the next one is replaced, in the encoding of its own place
+                    Dim pos As Integer = sOutputScript.IndexOf(param.Tag, searchFrom)
+                    If pos > -1 Then
+                        sOutputScript = sOutputScript.Remove(pos, param.Tag.Length).Insert(pos, sValue)
+                        searchFrom = pos + sValue.Length
+                    End If
                 Next
 
             Catch ex As Exception
-
+                Me.env.LogError(HttpContext.Current, ex.Message)
+                For Each param In ParameterList
+                    sOutputScript = sOutputScript.Replace(param.Tag, "")
+                Next
             End Try
         End If
 
