@@ -80,6 +80,11 @@ Public Class SitePagesTests
         admin.Get("BribeNoSections.aspx")
         admin.Submit(Form("FilterPage", SectionRulesTests.HostPageID, "FilterTabPage", CStr(tab.Prop("ID").Value)))
         Assert.Contains("BribeNoSection.aspx?FilterTabPage=" & CStr(tab.Prop("ID").Value) & "&amp;FilterPage=" & SectionRulesTests.HostPageID & "&amp;BCAction=0&amp;PageID=" & SectionRulesTests.HostPageID & "&amp;ParentSectionID=" & CStr(tab.Prop("ID").Value), admin.Html)
+        ' A tab page is passed on without a page, and no page passes no tab page.
+        admin.Submit(Form("FilterPage", "", "FilterTabPage", CStr(tab.Prop("ID").Value)))
+        Assert.Contains("&amp;ParentSectionID=" & CStr(tab.Prop("ID").Value), admin.Html)
+        admin.Submit(Form("FilterPage", SectionRulesTests.HostPageID, "FilterTabPage", ""))
+        Assert.DoesNotContain("ParentSectionID", admin.Html)
         Assert.DoesNotContain("id=""btnNew""", New SiteClient("user").Get("BribeNoSections.aspx"))
     End Sub
 
@@ -153,6 +158,11 @@ Public Class SitePagesTests
         admin.Get("BribeNoSectionTitle.aspx?SectionID=" & id)
         admin.Submit(Form("RemoveTranslation", "1"))
         Assert.Null(Stored(id, "CaptionXML"))
+        ' Translations saved before the user's language was installed: the title starts from the main title.
+        bc.Prop("CaptionXML").Value = "<?xml version=""1.0""?><ArrayOfSectionCaption><SectionCaption><LanguageCode>NL</LanguageCode><Description>Notities</Description></SectionCaption></ArrayOfSectionCaption>"
+        bc.Update()
+        admin.Get("BribeNoSectionTitle.aspx?SectionID=" & id)
+        Assert.Contains("name=""Caption"" value=""" & CStr(Stored(id, "Caption")) & """", admin.Html)
     End Sub
 
     <Fact>

@@ -45,7 +45,8 @@ Public Class WizardExportImportTests
         admin.Submit(SitePagesTests.Form("Generate", "1", "bfEasyList", "1", "EasyListType", "1"))
         Assert.Contains("window.parent.returnValue = '", admin.Html)
         Assert.Contains("var P1 = \'{{KeyValue}}\';", admin.Html)
-        Assert.Contains("var P2 = \'\'; -- TODO check parameter", admin.Html)
+        Assert.Contains("var P2 = \'\'; // TODO check parameter", admin.Html)
+        Assert.Contains("&P1=\' + P1 + \'&P2=\' + P2;", admin.Html)
         Assert.Contains("iframeEL1", admin.Html)
     End Sub
 
@@ -96,7 +97,7 @@ Public Class WizardExportImportTests
         admin.Get("BribeNoExport.aspx")
         admin.Html = admin.Html.Replace($"value=""{a.Prop("ID").Value}""", $"value=""{a.Prop("ID").Value}"" checked").Replace($"value=""{b.Prop("ID").Value}""", $"value=""{b.Prop("ID").Value}"" checked")
         Dim xml = admin.Submit(SitePagesTests.Form("DoExport", "1"))
-        Assert.Equal("attachment;filename=EasyScript - Export.xml", admin.Headers("Content-Disposition"))
+        Assert.Equal("attachment;filename=""EasyScript - Export.xml""", admin.Headers("Content-Disposition"))
         Dim sections = CType(New XmlSerializer(GetType(List(Of EasySection))).Deserialize(New IO.StringReader(xml)), List(Of EasySection))
         Assert.Equal({CStr(a.Prop("ID").Value), CStr(b.Prop("ID").Value)}.OrderBy(Function(x) x), sections.Select(Function(s) s.ID.ToString()).OrderBy(Function(x) x))
         ' With a tab page chosen in the filter, only its sections are listed.
@@ -114,7 +115,7 @@ Public Class WizardExportImportTests
         a.Prop("Description").Value = "Notes: a/b"
         a.Update()
         admin.Get("BribeNoExport.aspx?ExportID=" & CStr(a.Prop("ID").Value))
-        Assert.Equal("attachment;filename=EasyScript - Export (Notes_ a_b).xml", admin.Headers("Content-Disposition"))
+        Assert.Equal("attachment;filename=""EasyScript - Export (Notes_ a_b).xml""", admin.Headers("Content-Disposition"))
         Assert.Equal(403, GetStatus("user", "BribeNoExport.aspx"))
     End Sub
 

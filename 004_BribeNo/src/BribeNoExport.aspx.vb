@@ -320,7 +320,7 @@ Public Class BribeNoExport
         Response.ContentType = "application/xml; charset=""utf-8"""
         ' The attachment disposition makes the browser save the XML as a file instead of showing
         ' it.
-        Response.AddHeader("Content-Disposition", "attachment;filename=" + filename)
+        Response.AddHeader("Content-Disposition", "attachment;filename=""" + filename + """")
         Response.Write(xml)
         ' Ending the response keeps the page markup out of the downloaded file.
         Response.End()

@@ -83,9 +83,9 @@ Public Class BribeNoImport
             InitUI()
 
             HandleFileUpload()
-            If Not HandleImport() Then
-                ' HandleImport may have set CurrentAction back to Confirm, so the controls are set
-                ' again for that state.
+            If Not HandleImport() OrElse CurrentAction <> PageActions.Import Then
+                ' HandleFileUpload may have set CurrentAction back to SelectFile, and HandleImport
+                ' back to Confirm, so the controls are set again for that state.
                 InitUI()
             End If
         Catch ex As Exception

@@ -98,6 +98,8 @@ Partial Class BribeNoSectionTitle
                 SectionCaptions.Add(New SectionCaption With {.Description = langterm.String(captionID, defaultCaption), .LanguageCode = lang.Key})
             Next
         End If
+        ' A current language installed after the captions were saved starts from the main title.
+        If Not SectionCaptions.Exists(Function(x) x.LanguageCode = env.Term.Language) Then SectionCaptions.Add(New SectionCaption With {.Description = term.String(captionID, defaultCaption), .LanguageCode = env.Term.Language})
         Return True
     End Function
     ''' <summary>
@@ -196,7 +198,7 @@ Partial Class BribeNoSectionTitle
             ' field, so it posts no txtLanguage value of its own.
             For Each row In SectionCaptions.Where(Function(x) x.LanguageCode <> env.Term.Language).OrderBy(Function(x) x.LanguageCode)
                 .RowStart(iRow)
-                .RowCell($"{row.LanguageCode} - {dicLanguage(row.LanguageCode)}", "", True)
+                .RowCell($"{row.LanguageCode} - {If(dicLanguage.ContainsKey(row.LanguageCode), dicLanguage(row.LanguageCode), "")}", "", True)
                 ' The input name must stay txtLanguage plus the language code, because SaveData
                 ' reads each translation back under that exact form key.
                 .RowCell($"<input type=""text"" class=""saveHistory Text"" name=""txtLanguage{row.LanguageCode}"" id=""txtLanguage{row.LanguageCode}"" value=""{Server.HtmlEncode(row.Description)}"" size=""50"" onblur=""SysInputOnBlur(this)"" onfocus=""SysInputOnFocus(this);"">", "", False)

@@ -165,10 +165,10 @@ Public Class BribeNoSectionWizard
       If parameterStr.Length = 0 Then
         result.AppendLine("  var " & strPar & " = '{{KeyValue}}';")
       Else
-        result.AppendLine("  var " & strPar & " = ''; -- TODO check parameter")
+        result.AppendLine("  var " & strPar & " = ''; // TODO check parameter")
       End If
       lastIf = ""
-      parameterStr = String.Format("{0}&{1}=' + {2}", parameterStr, strPar, strPar)
+      parameterStr = String.Format("{0}{3}&{1}=' + {2}", parameterStr, strPar, strPar, If(parameterStr.Length = 0, "", " + '"))
     Next
 
     result.AppendLine("  var Url = 'CSEasyList.aspx?ID=" & Data(0).ToString & "&js=1" & EmbedHTML & parameterStr & lastIf & ";")

@@ -78,7 +78,7 @@ Public Class BribeNoSections
                 bc = Nothing
 
             Catch ex As Exception
-
+                errMsg.Errors.Add(ex.Message)
             End Try
         End If
         ' Cleared on every load, also for non-admins, so the next postback does not toggle the
@@ -154,7 +154,7 @@ Public Class BribeNoSections
                 uc.Add("PageID", FilterPage.Value)
             End If
 
-            If FilterPage.Value isnot nothing Then
+            If FilterTabPage.Value isnot nothing Then
                 uc.Add("ParentSectionID", FilterTabPage.Value)
             End If
         End If
