@@ -462,7 +462,7 @@ Public Class EasyScript
         trans = Me.conn.CreateTransaction(System.Data.IsolationLevel.ReadUncommitted)
 
         Try
-            tmp = conn.Query(qb, KeyValue, CType(16, Exact.Data.EDLQueryOptions))
+            tmp = conn.Query(qb, KeyValue, Exact.Data.EDLQueryOptions.ExecuteScalar)
 
             If tmp Is Nothing Then
                 Return False

@@ -181,9 +181,9 @@ Public Class BribeNoExport
                 url.Ref = PAGE_MAINT
                 url.Add("BCAction", BCActions.Update)
                 url.Add("ID", DirectCast(List.Data, Object(,))(x, Fields.ID))
-                ' Column 0 is the section ID, so the ticked values in cCheck.Value are the IDs
-                ' that GetDefinitionsToExport looks up.
-                cCheck.RowCellCheck(DirectCast(.Data, Object(,))(x, 0))
+                ' The ticked values in cCheck.Value are the section IDs that GetDefinitionsToExport
+                ' looks up.
+                cCheck.RowCellCheck(DirectCast(.Data, Object(,))(x, Fields.ID))
                 .RowCellRef(term.String(CInt(DirectCast(.Data, Object(,))(x, Fields.CaptionID)), CStr(DirectCast(.Data, Object(,))(x, Fields.Caption))), url.ToString)
                 .RowCell(CStr(DirectCast(.Data, Object(,))(x, Fields.Description)))
                 .RowCellTerm(CInt(DirectCast(.Data, Object(,))(x, Fields.SectionDescriptionTermID)), CStr(DirectCast(.Data, Object(,))(x, Fields.SectionDescription)))

@@ -90,7 +90,7 @@ Public Class BribeNoImport
             End If
         Catch ex As Exception
             ' Any failure here hides the import controls, so the page shows only the error.
-            errmsg.Mode = 0
+            errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
             errmsg.Errors.Add(ex.Message)
             btnImport.Visible = False
             crImport.Visible = False
@@ -120,7 +120,7 @@ Public Class BribeNoImport
     Private Sub HandleFileUpload()
         If CurrentAction = PageActions.Confirm Then
             If uploadedFile Is Nothing OrElse uploadedFile.ContentLength = 0 Then
-                errmsg.Mode = 0
+                errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
                 errmsg.Errors.Add(term.String(13926, "You haven't selected anything."))
                 CurrentAction = PageActions.SelectFile
                 Exit Sub
@@ -135,7 +135,7 @@ Public Class BribeNoImport
             Dim xml As String = New System.Text.UTF8Encoding().GetString(formData)
 
             If xml Is Nothing OrElse xml.ToString.Length = 0 Then
-                errmsg.Mode = 0
+                errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
                 errmsg.Errors.Add(term.String(13926, "You haven't selected anything."))
                 CurrentAction = PageActions.SelectFile
                 Exit Sub
@@ -144,7 +144,7 @@ Public Class BribeNoImport
             Definitions = GetDefinitionsFromXML(xml)
 
             If Definitions Is Nothing OrElse Definitions.Count = 0 Then
-                errmsg.Mode = 0
+                errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
                 errmsg.Errors.Add(term.String(13926, "You haven't selected anything."))
                 CurrentAction = PageActions.SelectFile
                 Exit Sub
@@ -174,7 +174,7 @@ Public Class BribeNoImport
         ' A Nothing cCheck.Value means no row was checked; the page goes back to the confirmation
         ' list.
         If Definitions Is Nothing OrElse Definitions.Count = 0 OrElse cCheck.Value Is Nothing Then
-            errmsg.Mode = 0
+            errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
             errmsg.Errors.Add(term.String(13926, "You haven't selected anything."))
             CurrentAction = PageActions.Confirm
             Return False
@@ -183,7 +183,7 @@ Public Class BribeNoImport
         Try
             ImportDefinitions(Definitions)
         Catch ex As Exception
-            errmsg.Mode = 0
+            errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
             errmsg.Errors.Add(ex.Message, True)
             Return False
         End Try
@@ -251,9 +251,9 @@ Public Class BribeNoImport
 
         ' The success message and the links are shown only when no section failed.
         If errmsg.Errors.Count > 0 Then
-            errmsg.Mode = 0
+            errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
         Else
-            errmsg.Mode = 2 'exact_icon = ok
+            errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Message
             errmsg.Errors.Add(term.String(36782, "All data imported successfully"))
             For Each t As EasySection In Definitions
                 ' Links are added only for sections that went through ImportOneDefinition without

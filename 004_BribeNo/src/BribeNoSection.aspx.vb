@@ -146,7 +146,7 @@ Partial Public Class BribeNoSection
                 q.Select = "1"
                 q.From = "BribeNoSections"
                 q.AppendWhereParameter("ParentSectionID", 1)
-                Dim res As Object = conn.Query(q, bc.Prop("ID").Value, 16)        ' 16 = Return as basic type.
+                Dim res As Object = conn.Query(q, bc.Prop("ID").Value, EDLQueryOptions.ExecuteScalar)
                 ' Any child row returns a value, which disables delete. Nothing means no section
                 ' has this record as its parent.
                 If res IsNot Nothing Then

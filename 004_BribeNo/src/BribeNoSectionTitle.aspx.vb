@@ -78,7 +78,7 @@ Partial Class BribeNoSectionTitle
         qb.From = "BribeNoSections"
         qb.AppendWhereParameter("ID", 1)
 
-        Dim result = conn.Query(qb, SectionID.Value, CType(32, EDLQueryOptions), Nothing, -1)
+        Dim result = conn.Query(qb, SectionID.Value, EDLQueryOptions.SingleRecord, Nothing, -1)
         If result Is Nothing Then Return False
         ' Default text
         Dim defaultCaption As String = result(0)
