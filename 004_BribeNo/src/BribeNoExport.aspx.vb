@@ -180,19 +180,19 @@ Public Class BribeNoExport
                 Dim url As New UrlCreator(env)
                 url.Ref = PAGE_MAINT
                 url.Add("BCAction", BCActions.Update)
-                url.Add("ID", DirectCast(List.Data, Object(,))(x, Fields.ID))
+                url.Add("ID", List.Data(x, Fields.ID))
                 ' The ticked values in cCheck.Value are the section IDs that GetDefinitionsToExport
                 ' looks up.
-                cCheck.RowCellCheck(DirectCast(.Data, Object(,))(x, Fields.ID))
-                .RowCellRef(term.String(CInt(DirectCast(.Data, Object(,))(x, Fields.CaptionID)), CStr(DirectCast(.Data, Object(,))(x, Fields.Caption))), url.ToString)
-                .RowCell(CStr(DirectCast(.Data, Object(,))(x, Fields.Description)))
-                .RowCellTerm(CInt(DirectCast(.Data, Object(,))(x, Fields.SectionDescriptionTermID)), CStr(DirectCast(.Data, Object(,))(x, Fields.SectionDescription)))
-                .RowCellTerm(CInt(DirectCast(.Data, Object(,))(x, Fields.ParentCaptionID)), CStr(DirectCast(.Data, Object(,))(x, Fields.ParentCaption)))
-                .RowCellTerm(CInt(DirectCast(.Data, Object(,))(x, Fields.PageCaptionID)), CStr(DirectCast(.Data, Object(,))(x, Fields.PageCaption)))
-                .RowCellCheck(CBool(DirectCast(.Data, Object(,))(x, Fields.IsMaint)), Checkmark.Alternate, "align=""center""")
-                .RowCellCheck(CBool(DirectCast(.Data, Object(,))(x, Fields.Enabled)), Checkmark.Default, "align=""center""")
-                .RowCellDate(CDate(DirectCast(.Data, Object(,))(x, Fields.Created)))
-                .RowCellDate(CDate(DirectCast(.Data, Object(,))(x, Fields.Modified)))
+                cCheck.RowCellCheck(.Data(x, Fields.ID))
+                .RowCellRef(term.String(CInt(.Data(x, Fields.CaptionID)), CStr(.Data(x, Fields.Caption))), url.ToString)
+                .RowCell(CStr(.Data(x, Fields.Description)))
+                .RowCellTerm(CInt(.Data(x, Fields.SectionDescriptionTermID)), CStr(.Data(x, Fields.SectionDescription)))
+                .RowCellTerm(CInt(.Data(x, Fields.ParentCaptionID)), CStr(.Data(x, Fields.ParentCaption)))
+                .RowCellTerm(CInt(.Data(x, Fields.PageCaptionID)), CStr(.Data(x, Fields.PageCaption)))
+                .RowCellCheck(CBool(.Data(x, Fields.IsMaint)), Checkmark.Alternate, "align=""center""")
+                .RowCellCheck(CBool(.Data(x, Fields.Enabled)), Checkmark.Default, "align=""center""")
+                .RowCellDate(CDate(.Data(x, Fields.Created)))
+                .RowCellDate(CDate(.Data(x, Fields.Modified)))
                 .RowEnd()
             Next
         End With

@@ -134,7 +134,7 @@ Public Class BribeNoImport
 
             Dim xml As String = New System.Text.UTF8Encoding().GetString(formData)
 
-            If xml Is Nothing OrElse xml.ToString.Length = 0 Then
+            If xml Is Nothing OrElse xml.Length = 0 Then
                 errmsg.Mode = BCErrorMessages.BCErrorMessagesMode.Errors
                 errmsg.Errors.Add(term.String(13926, "You haven't selected anything."))
                 CurrentAction = PageActions.SelectFile

@@ -61,7 +61,6 @@ Public Class BribeNoSectionWizard
     crPropertyBrowser.Visible = False
     crEasyList.Visible = False
     crButtons.Visible = False
-    crButtons.Visible = False
     crMonitor.Visible = False
     crMonitorReplace.Visible = False
     btnAdd.Visible = False
