@@ -16,12 +16,12 @@ namespace BribeNo.Repository
 
         #region EasyErcBase Overrides
 
-        public override object get_GetDefault(string PropName)
+        public override object GetDefault(string PropName)
         {
             return null;
         }
 
-        public override bool get_GetValidate(string PropName)
+        public override bool GetValidate(string PropName)
         {
             if (PropName == "Script")
             {

@@ -16,9 +16,9 @@ namespace BribeNo.Repository
 
         #region Abstract Methods
 
-        public abstract object get_GetDefault(string PropName);
+        public abstract object GetDefault(string PropName);
 
-        public abstract bool get_GetValidate(string PropName);
+        public abstract bool GetValidate(string PropName);
 
         public abstract void PerformProcess(EREditMode EditMode);
 
@@ -64,7 +64,7 @@ namespace BribeNo.Repository
 
         public object get_Default(string PropName)
         {
-            return get_GetDefault(PropName);
+            return GetDefault(PropName);
         }
 
         protected bool AddValidationError(string PropName, string Msg, bool ClearExistingPropertyMsg = true)
@@ -119,7 +119,7 @@ namespace BribeNo.Repository
 
         public bool Validate(string PropName)
         {
-            return get_GetValidate(PropName);
+            return GetValidate(PropName);
         }
 
         public void Process(EREditMode EditMode)

@@ -192,15 +192,15 @@ Public Class BribeNoImport
     End Function
 
     Private Function GetDefinitionsFromXML(xml As String) As List(Of EasySection)
-        Dim terms As New List(Of EasySection)
+        Dim sections As New List(Of EasySection)
         ' XmlSerializer for a List(Of EasySection) expects the root element ArrayOfEasySection.
         ' Malformed XML throws, and Page_Load shows that as an error.
-        Dim serializer As New XmlSerializer(terms.GetType)
+        Dim serializer As New XmlSerializer(sections.GetType)
         Dim reader As New StringReader(xml)
-        terms = DirectCast(serializer.Deserialize(reader), List(Of EasySection))
+        sections = DirectCast(serializer.Deserialize(reader), List(Of EasySection))
         reader.Close()
 
-        Return terms
+        Return sections
     End Function
 
     Private Function DoImportID(DefID As Guid) As Boolean

@@ -154,7 +154,7 @@ Public Class BribeNoSectionWizard
     End If
 
     Dim parameterStr As String = ""
-    Dim lastIf As String = "'"
+    Dim closingQuote As String = "'"
 
     result.AppendLine("<script type=""text/javascript"">")
     result.AppendLine("$(document).ready(function() { ")
@@ -166,11 +166,11 @@ Public Class BribeNoSectionWizard
       Else
         result.AppendLine("  var " & strPar & " = ''; // TODO check parameter")
       End If
-      lastIf = ""
+      closingQuote = ""
       parameterStr = String.Format("{0}{3}&{1}=' + {2}", parameterStr, strPar, strPar, If(parameterStr.Length = 0, "", " + '"))
     Next
 
-    result.AppendLine("  var Url = 'CSEasyList.aspx?ID=" & Data(0).ToString & "&js=1" & EmbedHTML & parameterStr & lastIf & ";")
+    result.AppendLine("  var Url = 'CSEasyList.aspx?ID=" & Data(0).ToString & "&js=1" & EmbedHTML & parameterStr & closingQuote & ";")
 
     result.AppendLine("  [[getdata]]")
     result.AppendLine("});")
