@@ -4,4 +4,4 @@
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
 rm -f "$1"
-cat "$here/host.sql" "$here/../002_BribeNoRepository/src/BribeNo.sql" "$here/hostpages.sql" | sqlite3 "$1" >/dev/null
+cat "$here/host.sql" "$here/../BribeNo.Repository/BribeNo.sql" "$here/hostpages.sql" | sqlite3 "$1" >/dev/null

@@ -20,8 +20,8 @@ stop
 
 dotnet build "$root/BribeNo.slnx" -nologo -v q >/dev/null
 mkdir -p "$site/bin" "$site/App_Data" "$site/logs"
-cp -r "$root"/004_BribeNo/src/*.aspx "$root"/stubs/web/* "$site/"
-for p in 004_BribeNo/src 001_BribeNoExtension/src 002_BribeNoRepository/src; do
+cp -r "$root"/BribeNo/*.aspx "$root"/stubs/web/* "$site/"
+for p in BribeNo BribeNo.Extension BribeNo.Repository; do
     cp "$root/$p"/bin/Debug/net48/*.dll "$root/$p"/bin/Debug/net48/*.repository.xml "$site/bin/" 2>/dev/null || true
 done
 [ -f "$site/App_Data/exact.db" ] || bash "$root/stubs/makedb.sh" "$site/App_Data/exact.db"
